@@ -358,6 +358,45 @@ Partial Public Class fmDownload
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Imports the registry options of the REGISTRO packages from their plain files in the
+    ''' installation folder, one option a line: liv1;liv2;liv3;diput;diptdoc;dipaz;idut;idaz;idtdoc;nomprop;valprop.
+    ''' The REGDIR flags are set where that row exists; the REGPROP value is updated, or inserted.
+    ''' </summary>
     Private Sub CaricaOpzioniRegistro(ProfiloInst As String, NortaliaConnection As SqlConnection)
+        Dim strFile As String
+        Dim campi() As String
+        Dim strLocLiv() As String
+        Dim ds As DataSet = Nothing
+        Try
+            For Each Pacchetto As ArrayPacchetti In Pacchetti
+                If UCase(Pacchetto.Modulo) = "REGISTRO" Then
+                    strFile = IO.Path.Combine(strCartellaInstallazione, Pacchetto.File)
+                    AggiungiLogFile(strFileLog, Now() & " : Importazione opzioni di registro dal file: " & strFile)
+                    For Each strRiga As String In IO.File.ReadAllLines(strFile)
+                        If Trim(strRiga) <> "" Then
+                            campi = Split(strRiga, ";")
+                            strLocLiv = New String() {campi(0), campi(1), campi(2)}
+                            If ImportazioneSelectRegProp(strLocLiv, ds, strFile, NortaliaConnection) AndAlso ds.Tables(0).Rows.Count > 0 Then
+                                ImportazioneUpdateRegProp(strLocLiv, campi(3), campi(4), campi(5), strFile, NortaliaConnection)
+                            End If
+                            If ImportazioneSelectWhereRegProp(strLocLiv, campi(6), campi(7), campi(8), campi(9), ds, strFile, NortaliaConnection) Then
+                                If ds.Tables(0).Rows.Count > 0 Then
+                                    ImportazioneUpdateWhereRegProp(strLocLiv, campi(10), campi(6), campi(7), campi(8), campi(9), strFile, NortaliaConnection)
+                                Else
+                                    ImportazioneInsertIntoRegProp(strLocLiv, campi(10), campi(6), campi(7), campi(8), campi(9), strFile, NortaliaConnection)
+                                End If
+                            End If
+                        End If
+                    Next
+                End If
+            Next
+        Catch ex As Exception
+            MessageBox.Show("Errore durante l'esecuzione del processo nella funzione CaricaOpzioniRegistro, Errore: " & ex.Message & ", contattare assistenza tecnica area Nortalia.", "Errore FenleLix", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            AggiungiLogFile(strFileLog, Now() & " Errore durante l'esecuzione del processo nella funzione CaricaOpzioniRegistro, Errore: " & ex.Message)
+            lbComponenti.Text = "Errore"
+        Finally
+            Cursor = Cursors.Arrow
+        End Try
     End Sub
 End Class

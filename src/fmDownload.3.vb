@@ -169,9 +169,9 @@ Partial Public Class fmDownload
             dsAziende = Nothing
 
         Catch ex As Exception
-            MessageBox.Show("Errore durante l'esecuzione del processo nella funzione CreaRifRivenditore, Errore: " & ex.Message & ", contattare assistenza tecnica area Nortalia.", "Errore FenleLix", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show("Errore durante l'esecuzione del processo nella funzione SettaDB, Errore: " & ex.Message & ", contattare assistenza tecnica area Nortalia.", "Errore FenleLix", MessageBoxButtons.OK, MessageBoxIcon.Error)
             lbComponenti.Text = "Errore"
-            AggiungiLogFile(strFileLog, DateAndTime.Now & " Errore durante l'esecuzione del processo nella funzione CreaRifRivenditore, Errore: " & ex.Message)
+            AggiungiLogFile(strFileLog, DateAndTime.Now & " Errore durante l'esecuzione del processo nella funzione SettaDB, Errore: " & ex.Message)
         Finally
             ' This runs on both success and error.
             Me.Cursor = Cursors.Arrow
