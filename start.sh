@@ -2,9 +2,11 @@
 # Starts FenleLix on this machine's stand-ins: a Mono registry of its own whose Uninstall key
 # points at stubs/install (profile AZ1), the SQL Server stand-in (stubs/SqlServer) on 127.0.0.1,14330
 # with the sample rows, and the update site (stubs/web) on http://127.0.0.1:18080/aggiornamenti/.
-# Its arguments go on to the program (a profile name). Build first (see README).
+# Its arguments go on to the program (a profile name).
 set -eu
 here=$(cd "$(dirname "$0")" && pwd)
+dotnet build "$here/src/FenleLix.vbproj" -nologo -v q >/dev/null
+dotnet build "$here/stubs/SqlServer/SqlServer.vbproj" -nologo -v q >/dev/null
 run=$(mktemp -d /tmp/fenlelix.XXXXXX)
 key=$run/registry/LocalMachine/software/microsoft/windows/currentversion/uninstall/ntsinformaticabusiness_is1
 mkdir -p "$key"
