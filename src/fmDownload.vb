@@ -149,7 +149,6 @@ Partial Public Class fmDownload
             End If
 
             ' Step 2: the plain components into the installation folder, then the database.
-            Cursor = Cursors.WaitCursor
             StBar.Items("ToolStripStatusLabel").Text = "Caricamento componenti sul Server, ATTENDERE !!!!!"
             ProgressBar3.Value = 0
             For intPacchetto As Integer = 0 To Pacchetti.Length - 1

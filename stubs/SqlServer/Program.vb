@@ -48,9 +48,10 @@ Module Program
                     Select Case tipo
                         Case &H12 : Invia(s, RispostaPrelogin())
                         Case &H10 : Invia(s, RispostaLogin(dati))
-                        Case &H1 : Invia(s, Esegui(Encoding.Unicode.GetString(dati, SaltaIntestazioni(dati), dati.Length - SaltaIntestazioni(dati)), New Dictionary(Of String, Object)))
+                        Case &H1
+                            Dim inizio As Integer = SaltaIntestazioni(dati)
+                            Invia(s, Esegui(Encoding.Unicode.GetString(dati, inizio, dati.Length - inizio), New Dictionary(Of String, Object)))
                         Case &H3 : Invia(s, EseguiRpc(dati))
-                        Case &H6 : Invia(s, Fine(&H20, 0))
                     End Select
                 Loop
             End Using
@@ -161,23 +162,10 @@ Module Program
             r.ReadByte()
             Dim tipo As Byte = r.ReadByte()
             If tipo <> &HE7 Then Return Errore("Tipo di parametro non gestito dal sostituto: 0x" & Hex(tipo))
-            Dim massimo As UShort = r.ReadUInt16()
-            r.ReadBytes(5)
+            r.ReadBytes(2 + 5) ' maximum length, collation
             Dim valore As Object = Nothing
-            If massimo = &HFFFF Then
-                If r.ReadUInt64() <> &HFFFFFFFFFFFFFFFFUL Then
-                    Dim testo As New MemoryStream
-                    Do
-                        Dim parte As Integer = r.ReadInt32()
-                        If parte = 0 Then Exit Do
-                        testo.Write(r.ReadBytes(parte), 0, parte)
-                    Loop
-                    valore = Encoding.Unicode.GetString(testo.ToArray())
-                End If
-            Else
-                Dim lunghezza As UShort = r.ReadUInt16()
-                If lunghezza <> &HFFFF Then valore = Encoding.Unicode.GetString(r.ReadBytes(lunghezza))
-            End If
+            Dim lunghezza As UShort = r.ReadUInt16()
+            If lunghezza <> &HFFFF Then valore = Encoding.Unicode.GetString(r.ReadBytes(lunghezza))
             If nome = "" Then valori.Add(valore) Else parametri(nome) = valore
         End While
         Return Esegui(CStr(valori(0)), parametri)
@@ -257,7 +245,7 @@ Module Program
         Return m.ToArray()
     End Function
 
-    ''' <summary>DONE token: status (0x10 count valid, 0x02 error, 0x20 attention), then the row count.</summary>
+    ''' <summary>DONE token: status (0x10 count valid, 0x02 error), then the row count.</summary>
     Private Function Fine(stato As Integer, righe As Long) As Byte()
         Return Concatena(New Byte() {&HFD, CByte(stato), 0, 0, 0}, BitConverter.GetBytes(righe))
     End Function
