@@ -64,9 +64,10 @@ Partial Public Class fmDownload
 
             If ComboProfili.SelectedIndex = ComboProfili.Items.Count - 1 Then
                 ' Manual entry: the profile is the chosen .CFG file's name, the folder is its folder.
-                OpenFileDialog.Filter = "File di configurazione profilo (*.CFG)|*.CFG"
+                OpenFileDialog.Filter = "File di configurazione profilo (*.CFG)|*.CFG;*.cfg"
                 OpenFileDialog.FileName = ""
                 If OpenFileDialog.ShowDialog() <> DialogResult.OK Then Exit Sub
+                strFileCfg = OpenFileDialog.FileName
                 strProfilo = Path.GetFileNameWithoutExtension(OpenFileDialog.FileName)
                 strCartellaInstallazione = Path.GetDirectoryName(OpenFileDialog.FileName)
             Else
@@ -74,11 +75,15 @@ Partial Public Class fmDownload
                 strItem = ComboProfili.Items.Item(ComboProfili.SelectedIndex).ToString
                 strProfilo = Trim(Mid(strItem, 1, InStr(strItem, "[") - 1))
                 strCartellaInstallazione = Mid(strItem, InStr(strItem, "{") + 1, InStrRev(strItem, "}") - InStr(strItem, "{") - 1)
+                ' The profile's file as Load found it: its extension is .CFG in any case.
+                strFileCfg = Path.Combine(strCartellaInstallazione, strProfilo & ".CFG")
+                For Each strFile As String In Directory.GetFiles(strCartellaInstallazione, strProfilo & ".*")
+                    If UCase(Path.GetExtension(strFile)) = ".CFG" Then strFileCfg = strFile
+                Next
             End If
             AggiungiLogFile(strFileLog, Now() & " : Profilo: " & strProfilo & ", cartella di installazione: " & strCartellaInstallazione)
 
             ' The profile's .CFG holds Key=Value lines; the password is stored encoded.
-            strFileCfg = Path.Combine(strCartellaInstallazione, strProfilo & ".CFG")
             If Not File.Exists(strFileCfg) Then
                 MessageBox.Show("ATTENZIONE!!!, file di configurazione del profilo non trovato: " & strFileCfg, "Errore FenleLix", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 AggiungiLogFile(strFileLog, Now() & " : File di configurazione del profilo non trovato: " & strFileCfg)

@@ -22,6 +22,7 @@ Public Class DownloadTests
     Public Sub ConProseguiCaricaIComponentiEAggiornaIlDatabase()
         Using ambiente As New Ambiente, risposte As New Risposte, form As New fmDownload
             ambiente.AvviaStandIn()
+            File.Move(Path.Combine(Ambiente.CartellaInstallazione, "AZ1.CFG"), Path.Combine(Ambiente.CartellaInstallazione, "AZ1.cfg"))
             AvviaDownload(form)
 
             For Each nome As String In {"FLXCOMP1.DLL", "LEGGIMI.TXT", "OPZIONI.REG"}
