@@ -310,10 +310,15 @@ Partial Public Class fmDownload
 
 
                         dirSelectedDir = New IO.DirectoryInfo(strPathProg & "\")
-                        ' If the folder is missing or unreadable, the exception ends the whole
-                        ' scan in the Catch below, so later keys are not read and the manual entry
-                        ' is never added.
-                        dirFiles = dirSelectedDir.GetFiles()
+                        ' A missing or unreadable folder lists no profile; the scan goes on with
+                        ' the next key.
+                        Try
+                            dirFiles = dirSelectedDir.GetFiles()
+                        Catch ex As IO.IOException
+                            Continue For
+                        Catch ex As UnauthorizedAccessException
+                            Continue For
+                        End Try
 
                         For Each singleFile In dirFiles
 

@@ -20,6 +20,23 @@ Public Class AvvioTests
     End Sub
 
     <Fact>
+    Public Sub Load_UnaCartellaDiInstallazioneRimossaNonFermaLaRicerca()
+        Dim chiave As String = Path.Combine(Ambiente.Temporanea, "registry/LocalMachine/software/microsoft/windows/currentversion/uninstall/ntsinformaticabusnet2_is1")
+        Directory.CreateDirectory(chiave)
+        File.WriteAllText(Path.Combine(chiave, "values.xml"), "<values><value name=""InstallLocation"" type=""string"">" & Ambiente.Temporanea & "/rimossa/</value></values>")
+        Try
+            Using ambiente As New Ambiente, risposte As New Risposte, form As New fmDownload
+                form.Show()
+
+                Assert.Equal({"AZ1 [Gestionale - Rel: 1.0], {" & Ambiente.CartellaInstallazione & "}", Ambiente.Manuale}, form.ComboProfili.Items.Cast(Of Object)().Select(Function(v) v.ToString()).ToArray())
+                Assert.DoesNotContain(risposte.Messaggi, Function(m) m.Contains("fmDownload_Load"))
+            End Using
+        Finally
+            Directory.Delete(chiave, True)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub Load_SenzaProfiliLasciaSoloLaSceltaManualeEAvvisa()
         Using ambiente As New Ambiente, risposte As New Risposte, form As New fmDownload
             File.Delete(Path.Combine(Ambiente.CartellaInstallazione, "AZ1.CFG"))
