@@ -13,7 +13,7 @@ Public Class fmBrowser
 
     Private Sub cmdAnnulla_Click(sender As Object, e As EventArgs) Handles cmdAnnulla.Click
 
-        Dim ior As Integer
+        Dim ior As DialogResult
 
         ior = MessageBox.Show("Sei sicuro di voler Abbandonare l'aggiornamento al gestionale DORLEZO?",
                           "Conferma proseguo aggiornamento",
@@ -21,8 +21,8 @@ Public Class fmBrowser
                           MessageBoxIcon.Question,
                           MessageBoxDefaultButton.Button2)
 
-        ' 6 is DialogResult.Yes; No is the default button, so pressing Enter keeps the update.
-        If ior = 6 Then
+        ' No is the default button, so pressing Enter keeps the update.
+        If ior = DialogResult.Yes Then
             bNonProseguiAgg = True
             Me.Close()
         End If
