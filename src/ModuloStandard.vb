@@ -69,13 +69,9 @@ Module ModuloStandard
     'per testare se il processo sia x64 o x32 bit
     Function IsWin64Bit() As Boolean
 
-        Dim ptrSize As Integer = 0
-
-        ptrSize = IntPtr.Size
-
         ' Pointer size gives the bitness of this process, not of Windows: a 32-bit process on
         ' 64-bit Windows returns False. Any size other than 4 counts as 64-bit.
-        Select Case ptrSize
+        Select Case IntPtr.Size
             Case 4
                 Return False
             Case Else
@@ -129,9 +125,7 @@ Module ModuloStandard
             ' can differ.
             AggiungiLogFile(strFileLog, "Sono dentro alla funzione Retrun_SO, sistema operativo rilevato: " & Environment.OSVersion.ToString)
             '----------------------------------------------------------------------------------------------
-            Dim strOS As String = ""
-            strOS = My.Computer.Info.OSFullName
-            Return strOS
+            Return My.Computer.Info.OSFullName
             '----------------------------------------------------------------------------------------------
 
         Catch ex As InvalidOperationException

@@ -301,7 +301,7 @@ Partial Public Class fmDownload
                 ' Write output file with the cryptostream.
                 csCryptoStream.Write(bytBuffer, 0, intBytesInCurrentBlock)
                 ' Update lngBytesProcessed
-                lngBytesProcessed = lngBytesProcessed + CLng(intBytesInCurrentBlock)
+                lngBytesProcessed = lngBytesProcessed + intBytesInCurrentBlock
             End While
 
             ' Close when done.
